@@ -1,0 +1,5 @@
+Partial Module Common
+    Public PaperList As New List(Of Paper)
+    Public IsEveing As Boolean = False
+
+End Module
