@@ -308,7 +308,7 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
             For Each inp As StrBox In MainGrid.Children
                 inp.Kongxin = Kongxinzi.KxLine
                 inp.Foreground = Kongxinzi.Foreground
-                m.c()
+                m.DoEvents()
             Next
         End Set
     End Property
@@ -387,12 +387,12 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
 
                 Dim m As New DoEvents
                 AddHandler m.ReEv, AddressOf DoE_ReEv
-                m.c()
+                m.DoEvents()
             Next
         Next
         Dim n As New DoEvents
         AddHandler n.ReEv, AddressOf DoE_ReEv
-        n.c()
+        n.DoEvents()
         SetTag()
         SetTxt(_Text)
     End Sub
@@ -436,7 +436,7 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
             End Try
             Dim m As New DoEvents
             AddHandler m.ReEv, AddressOf DoE_ReEv
-            m.c()
+            m.DoEvents()
         Next
     End Sub
     ''' <summary>
@@ -558,7 +558,7 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
     ''' 保存内存图片
     ''' </summary>
     ''' <returns></returns>
-    Public Function SaveMem() As Drawing.Bitmap
+    Public Function SaveMem() As System.Drawing.Bitmap
         Dim bt As New GridToBmp
         Return bt.BitmapImage2Bitmap(NewZitie, 300)
 

@@ -92,7 +92,7 @@ Public Class MyPanel
             End If
         End Set
     End Property
-    Dim _Swh As SizeF = New Drawing.SizeF(0, 0)
+    Dim _Swh As SizeF = New System.Drawing.SizeF(0, 0)
     Public Property Swh As SizeF
         Get
             Return _Swh
