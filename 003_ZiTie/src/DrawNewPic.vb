@@ -331,10 +331,10 @@ Public Class DrawNewPic
                         ' above run to n to give the n + 1 borders.
                         dPen.DashPattern = dashArray
                         For i As Integer = 0 To yNum - 1
-                            ReG.DrawLine(dPen, x, y + (i + 0.5) * NowGongju.GSize.Height, xLen + x, y + (i + 0.5) * NowGongju.GSize.Height)
+                            ReG.DrawLine(dPen, x, CSng(y + (i + 0.5) * NowGongju.GSize.Height), xLen + x, CSng(y + (i + 0.5) * NowGongju.GSize.Height))
                         Next
                         For i As Integer = 0 To xNum - 1
-                            ReG.DrawLine(dPen, x + (i + 0.5) * NowGongju.GSize.Width, y, x + (i + 0.5) * NowGongju.GSize.Width, yLen + y)
+                            ReG.DrawLine(dPen, CSng(x + (i + 0.5) * NowGongju.GSize.Width), y, CSng(x + (i + 0.5) * NowGongju.GSize.Width), yLen + y)
                         Next
                     Case 1 '米字格
                         For i As Integer = 0 To yNum
@@ -348,10 +348,10 @@ Public Class DrawNewPic
                         dPen.DashStyle = DashStyle.Custom
                         dPen.DashPattern = dashArray
                         For i As Integer = 0 To yNum - 1
-                            ReG.DrawLine(dPen, x, y + (i + 0.5) * NowGongju.GSize.Height, xLen + x, y + (i + 0.5) * NowGongju.GSize.Height)
+                            ReG.DrawLine(dPen, x, CSng(y + (i + 0.5) * NowGongju.GSize.Height), xLen + x, CSng(y + (i + 0.5) * NowGongju.GSize.Height))
                         Next
                         For i As Integer = 0 To xNum - 1
-                            ReG.DrawLine(dPen, x + (i + 0.5) * NowGongju.GSize.Width, y, x + (i + 0.5) * NowGongju.GSize.Width, yLen + y)
+                            ReG.DrawLine(dPen, CSng(x + (i + 0.5) * NowGongju.GSize.Width), y, CSng(x + (i + 0.5) * NowGongju.GSize.Width), yLen + y)
                         Next
                         Trace.Write(vbCrLf & "Xlen=" & xLen & vbCrLf)
                         ' The diagonal strip is three times the longer side of the grid. Its

@@ -12,10 +12,11 @@ Public Class ImgTab
 End Class
 
 ''' <summary>
-''' BitmapImage that carries a string ID alongside the image data.
+''' Carries a string ID alongside the image data. BitmapImage is sealed, so the image is held, not
+''' derived from.
 ''' </summary>
 Public Class ImageData
-    Inherits BitmapImage
+    Public Property Image As BitmapImage
 
     Public Property ID As String
 End Class

@@ -177,7 +177,7 @@ Public Class ScrollBox
         End Try
 
     End Sub
-    Public Sub ModiAllPage(ps As Drawing.SizeF, ss As Drawing.SizeF, ws As Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As Integer)
+    Public Sub ModiAllPage(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As Integer)
         Try
             ' Every child must be a MyPanel. Any other child throws on the loop cast and ends the
             ' whole update in the catch.
@@ -227,7 +227,7 @@ Public Class ScrollBox
         Next
     End Sub
 
-    Public Sub ModiPage(ByVal PageS As Drawing.Size, XyNum As XYN)
+    Public Sub ModiPage(ByVal PageS As System.Drawing.Size, XyNum As XYN)
         For Each e As GridPanel In CtrlBox.Children
             If e IsNot Nothing Then
                 e.XyNum = XyNum
@@ -235,7 +235,7 @@ Public Class ScrollBox
             End If
         Next
     End Sub
-    Public Sub ModiFont(ByVal PageS As Drawing.Size, XyNum As XYN, f As FontFamily, SingelS As Drawing.Size, ByVal size As Double, wy As Thickness, b As Integer, z As Integer)
+    Public Sub ModiFont(ByVal PageS As System.Drawing.Size, XyNum As XYN, f As FontFamily, SingelS As System.Drawing.Size, ByVal size As Double, wy As Thickness, b As Integer, z As Integer)
         For Each e As GridPanel In CtrlBox.Children
             If e IsNot Nothing Then
                 e.XyNum = XyNum
@@ -259,7 +259,7 @@ Public Class ScrollBox
         IsEveing = b
     End Sub
 
-    Public Sub ModiMige(d As Integer, XyNum As XYN, SingelS As Drawing.Size)
+    Public Sub ModiMige(d As Integer, XyNum As XYN, SingelS As System.Drawing.Size)
         For Each e As GridPanel In CtrlBox.Children
             If e IsNot Nothing Then
                 e.Dige = d
@@ -299,7 +299,7 @@ Public Class ScrollBox
             End If
         Next
     End Sub
-    Public Sub ModiAllPage(ps As Drawing.SizeF, ss As Drawing.SizeF, ws As Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige, w As Thickness, k As Boolean, b As Integer, z As Integer)
+    Public Sub ModiAllPage(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige, w As Thickness, k As Boolean, b As Integer, z As Integer)
         Try
             ' A zero cell height returns here before "ModiOk" is raised, so waiters on that event
             ' get nothing.
@@ -419,7 +419,7 @@ Public Class ScrollBox
         Next
         Return cs
     End Function
-    Public Sub ModiImg(Obj As ImgLi, s As Drawing.Bitmap, l As Drawing.Bitmap, id As String)
+    Public Sub ModiImg(Obj As ImgLi, s As System.Drawing.Bitmap, l As System.Drawing.Bitmap, id As String)
         Dim img As ImgLi = TryCast(CtrlBox.FindName(id), ImgLi)
         If img IsNot Nothing Then
             img.MainSource = Obj.MainSource
@@ -617,7 +617,7 @@ Public Class ScrollBox
     ''' completion signal. The delay yields first. The update then runs at SystemIdle, after all
     ''' other pending dispatcher work.
     ''' </summary>
-    Public Async Sub AsynModi(ps As Drawing.SizeF, ss As Drawing.SizeF, ws As Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige,
+    Public Async Sub AsynModi(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige,
     w As Thickness, k As Boolean, b As Integer, z As Integer)
         Await Task.Delay(10)
         ThreadPool.QueueUserWorkItem(Sub() Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() ModiAllPage(ps, ss, ws, _XYN, fx, f, str, fs, dg, w, k, b, z))))

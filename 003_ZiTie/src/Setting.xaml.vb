@@ -8,10 +8,10 @@ Imports System.Windows
 Public Class Setting
     Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
         Dim path = AppDomain.CurrentDomain.BaseDirectory & "\Fonts.json"
-        ' GetFonts runs before the FJson is built, so Obj takes whatever list FontLib refers to
+        ' GetFonts runs before the MyJson is built, so Obj takes whatever list FontLib refers to
         ' after that call.
         GetFonts()
-        Dim j = New FJson With {
+        Dim j = New MyJson With {
            .Obj = FontLib,
             .Path = path
                 }
@@ -24,7 +24,7 @@ Public Class Setting
 
     Private Sub FButton_Click(sender As Object, e As RoutedEventArgs)
         Dim path = AppDomain.CurrentDomain.BaseDirectory + "\Fonts.json"
-        Dim j = New FJson With {
+        Dim j = New MyJson With {
            .Obj = FontLib,
             .Path = path
                 }
