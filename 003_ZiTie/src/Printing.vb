@@ -36,10 +36,10 @@ End Class
 Public Class PrintPreviewWindow
     Inherits Window
 
-    Private ReadOnly Media As PageMediaSize
+    Private ReadOnly PageMedia As PageMediaSize
 
     Sub New(ByVal template As String, ByVal size As PageMediaSize, ByVal data As Object, ByVal renderer As IDocumentRenderer)
-        Media = size
+        PageMedia = size
         AddHandler Loaded, Sub() Content = New FlowDocumentPageViewer With {.Document = LoadDocumentAndRender(template, data, renderer)}
     End Sub
 
@@ -49,8 +49,8 @@ Public Class PrintPreviewWindow
     ''' </summary>
     Public Function LoadDocumentAndRender(ByVal template As String, ByVal data As Object, ByVal renderer As IDocumentRenderer) As FlowDocument
         Dim doc = DirectCast(Application.LoadComponent(New Uri(template, UriKind.Relative)), FlowDocument)
-        doc.PageWidth = Media.Width.Value
-        doc.PageHeight = Media.Height.Value
+        doc.PageWidth = PageMedia.Width.Value
+        doc.PageHeight = PageMedia.Height.Value
         doc.ColumnWidth = doc.PageWidth
         renderer.Render(doc, data)
         Return doc
