@@ -114,6 +114,9 @@ Partial Public Class Window3
 
         For j = 1 To n
             Dim p_new As New GridPanel() '创建一个新窗口对象
+            p_new.Dige = DigeType
+            p_new.ShuXie = SxFx
+            p_new.Kongxin = Not shixin
             p_new.XyNum = p.Num '赋值新窗口的x属性
             p_new.Width = p.WH.Width '赋值新窗口的宽度
             p_new.Height = p.WH.Height '赋值新窗口的高度
