@@ -16,9 +16,10 @@ Public Class Automatic
         RegDs = RegCe.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
         If RegDs Is Nothing Then
             ' A lookup can therefore create the Run key when it does not exist yet.
-            RegDs = RegCe.CreateSubKey("SOFTWARE").CreateSubKey("Microsoft").CreateSubKey("Windows").CreateSubKey("CurrentVersion").CreateSubKey("Run")
+            RegDs = RegCe.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
         End If
         ValueName = RegDs.GetValueNames()
+        RegDs.Close()
         For Each edp As String In ValueName
             ' Names match ignoring case, so "App" finds "APP".
             If edp.ToUpper() = keyName.ToUpper() Then
@@ -37,7 +38,7 @@ Public Class Automatic
         ' Any failure, including a missing Run key, is caught and reported as False.
         Try
             RegDs.SetValue(keyName, keyValue)
-            RegCe.Close()
+            RegDs.Close()
             r = True
         Catch
             r = False
@@ -57,6 +58,7 @@ Public Class Automatic
                     RegDs.DeleteValue(S, False)
                 End If
             Next
+            RegDs.Close()
         Catch
         End Try
     End Sub

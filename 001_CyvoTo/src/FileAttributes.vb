@@ -36,6 +36,7 @@ Public Class FileAttributes
 
 
     Private Declare Function SHGetFileInfo Lib "shell32" Alias "SHGetFileInfo" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef sfi As shfileinfo, ByVal cbsfi As Integer, ByVal uFlags As Integer) As Integer
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 
     Public Function getIcon(path As String) As Icon
 
@@ -44,7 +45,9 @@ Public Class FileAttributes
         ' Only the icon flag is passed, so hicon receives the large icon; Marshal.SizeOf gives the
         ' struct size.
         SHGetFileInfo(path, 0, shinfo, Marshal.SizeOf(shinfo), shgfiIcon) 'Speicheradresse an SHGetFileInfo übergeben 
-        Return System.Drawing.Icon.FromHandle(shinfo.hicon)
+        ' The clone owns a copy of the icon, so the handle SHGetFileInfo made can be destroyed.
+        getIcon = CType(System.Drawing.Icon.FromHandle(shinfo.hicon).Clone(), Icon)
+        DestroyIcon(shinfo.hicon)
 
     End Function
 

@@ -29,7 +29,9 @@ Public NotInheritable Class IconUtilities
 
         'Das Handle vom Icon holen wir uns über die Methode GetHbitmap 
 
-        handle = icon.ToBitmap.GetHbitmap()
+        Using bmp = icon.ToBitmap
+            handle = bmp.GetHbitmap()
+        End Using
 
         'Der Handle wird innerhalb von CreateBitmapSourceFromHBitmap in das BitmapSourceobjekt umgewandelt 
 

@@ -39,10 +39,13 @@ Public Class MyJson
         End Set
     End Property
 
-    Sub SaveJson()
+    ''' <summary>
+    ''' Returns "Success", or "Fail" when the file could not be written.
+    ''' </summary>
+    Function SaveJson() As String
         Dim json = JsonConvert.SerializeObject(Obj)
-        writeNewtext(_Path, 2, json)
-    End Sub
+        Return writeNewtext(_Path, 2, json)
+    End Function
 
     Sub SaveJsonDes()
         Dim json = JsonConvert.SerializeObject(Obj)
@@ -124,7 +127,7 @@ Public Class MyJson
             myEx.Close()
             myfs.Close()
             myfs = Nothing
-            writeNewtext = "Fail"
+            writeNewtext = "Success"
         Catch ex As Exception
             writeNewtext = "Fail"
             ex = Nothing
@@ -136,12 +139,8 @@ Public Class MyJson
         Dim str As String = ""
         Try
             str = IO.File.ReadAllText(_Path)
-            ' unescape decodes %XX and %uXXXX sequences, so "%41" becomes "A". SaveJson writes the
-            ' JSON unescaped, so such text inside saved values changes on reading.
-            str = Microsoft.JScript.GlobalObject.unescape(str)
         Catch ex As Exception
-            str = ""
-            ex = Nothing
+            Throw
         End Try
         Return str
     End Function

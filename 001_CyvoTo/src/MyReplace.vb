@@ -165,7 +165,7 @@ Public Class MyReplace
                     If Not (Left(t, 1) = "." Or Left(t, 1) = "-" Or Right(t, 1) = "." Or Right(t, 1) = "-") Then
                         If re = "" Then re = t Else re = re & n & t
                         ' Fires once per kept token.
-                        RaiseEvent ReTemp(Tem)
+                        RaiseEvent ReTemp(t)
                     End If
                 End If
             Next

@@ -15,7 +15,7 @@ Public Class Setting
            .Obj = FontLib,
             .Path = path
                 }
-        j.SaveJson()
+        If j.SaveJson() = "Fail" Then MsgBox("保存失败：" & path)
     End Sub
 
     Private Sub Button_Click_1(sender As Object, e As RoutedEventArgs)

@@ -18,6 +18,19 @@ Public Class MyJsonTests
     End Sub
 
     <Fact>
+    Public Sub SaveJson_IsReadBackUnchanged_AndReportsAFailedWrite()
+        Dim f = IO.Path.GetTempFileName()
+        Assert.Equal("Success", New MyJson With {.Obj = New Font With {.Name = "硬楷 50%41%u4E00"}, .Path = f}.SaveJson())
+        Dim got As JObject = Nothing
+        Dim r As New MyJson With {.Path = f}
+        AddHandler r.ReObj, Sub(o) got = o
+        r.ReadJson()
+        Assert.Equal("硬楷 50%41%u4E00", got("Name").ToString())
+        Assert.Equal("Fail", New MyJson With {.Obj = Item, .Path = IO.Path.Combine(f, "Fonts.json")}.SaveJson())
+        IO.File.Delete(f)
+    End Sub
+
+    <Fact>
     Public Sub SaveJsonDes_IsReadBackWithTheSameKey()
         Dim f = IO.Path.GetTempFileName()
         Dim j As New MyJson With {.Obj = Item, .Path = f, .Key = "0f3a"}
