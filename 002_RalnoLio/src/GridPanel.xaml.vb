@@ -32,8 +32,7 @@ Public Class GridPanel
     ''' A4纸大小
     ''' </summary>
     Public IS0A4 As System.Printing.PageMediaSize =
-System.Printing.LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability.FirstOrDefault(
-Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
+New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
 
 
     ''' <summary>
@@ -53,8 +52,7 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
         End Set
     End Property
     ''' <summary>
-    ''' IS0A4 is declared above, so it is already set here. If the default printer lists no A4 size,
-    ''' it is Nothing and construction fails with NullReferenceException.
+    ''' IS0A4 is declared above, so it is already set here.
     ''' </summary>
     Private _Psize As System.Windows.Size = New Size(IS0A4.Width, IS0A4.Height)
 
@@ -627,9 +625,9 @@ Function(x) x.PageMediaSizeName = System.Printing.PageMediaSizeName.ISOA4)
             FootUrl.RenderTransform = rt
         Else
             HeadTitle.HorizontalAlignment = HorizontalAlignment.Right
+            HeadTitle.FontSize = 30
             HeadTitle.Margin = New Thickness(0, heigthY, (widthX / 2) - (HeadTitle.FontSize / 2), 0)
             HeadTitle.FontFamily = FontF
-            HeadTitle.FontSize = 30
             HeadTitle.Height = HeadTitle.FontSize * 20
             HeadTitle.Width = HeadTitle.FontSize * 1.2
 

@@ -18,16 +18,17 @@ Public Class GridToBmp
     ''' <param name="dpi"></param>
     Public Sub RenderVisaulToBitmap(path As String, vsual As Controls.Grid, dpi As Integer)
         ' FileMode.Create replaces any existing file at path.
-        Dim m_FileStream As New FileStream(path, FileMode.Create)
-        ' Pixel size is ActualWidth times dpi over the system LogPixels. For example, 200 wide at
-        ' dpi 300 with LogPixels 96 gives 625 pixels, so the grid must already be laid out.
-        Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
-        bmp.Render(vsual)
-        Dim v As New PngBitmapEncoder
-        v.Frames.Add(BitmapFrame.Create(bmp))
-        v.Save(m_FileStream)
-        m_FileStream.Close()
-        m_FileStream.Dispose()
+        Using m_FileStream As New FileStream(path, FileMode.Create)
+            ' Pixel size is ActualWidth times dpi over the system LogPixels. For example, 200 wide at
+            ' dpi 300 with LogPixels 96 gives 625 pixels, so the grid must already be laid out.
+            Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
+            bmp.Render(vsual)
+            Dim v As New PngBitmapEncoder
+            v.Frames.Add(BitmapFrame.Create(bmp))
+            v.Save(m_FileStream)
+            m_FileStream.Close()
+            m_FileStream.Dispose()
+        End Using
     End Sub
 
     ''' <summary>
@@ -39,22 +40,23 @@ Public Class GridToBmp
     Public Function VisaulToBitmap(path As String, vsual As Controls.Grid, dpi As Integer) As Boolean
         ' Produces the same file as RenderVisaulToBitmap. It returns True whenever it completes,
         ' and failures arrive as exceptions instead.
-        Dim m_FileStream As New FileStream(path, FileMode.Create)
-        Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
-        bmp.Render(vsual)
-        Dim v As BitmapEncoder
-        v = New PngBitmapEncoder
-        v.Frames.Add(BitmapFrame.Create(bmp))
-        v.Save(m_FileStream)
-        m_FileStream.Close()
-        m_FileStream.Dispose()
+        Using m_FileStream As New FileStream(path, FileMode.Create)
+            Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
+            bmp.Render(vsual)
+            Dim v As BitmapEncoder
+            v = New PngBitmapEncoder
+            v.Frames.Add(BitmapFrame.Create(bmp))
+            v.Save(m_FileStream)
+            m_FileStream.Close()
+            m_FileStream.Dispose()
+        End Using
         Return True
     End Function
 
     Public Function RenderVisaulToMem(vsual As Controls.Grid, dpi As Integer)
         '内存文件
         Dim bitimage As New BitmapImage
-        ' Any failure is swallowed and the BitmapImage is returned as it stands.
+        ' Any failure is swallowed and Nothing is returned.
         Try
             Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
             '将呈现对象转换为图片
@@ -76,7 +78,7 @@ Public Class GridToBmp
                 bitimage.EndInit()
             End Using
         Catch ex As Exception
-
+            bitimage = Nothing
         End Try
         Return bitimage
     End Function
@@ -91,11 +93,12 @@ Public Class GridToBmp
         ' Save to memory (BitmapImage Byte Format)
         Using memory As New IO.MemoryStream()
             bitmapCodec.Save(memory)
-            Dim bmp = New System.Drawing.Bitmap(memory)
-            ' Copying detaches the result from the MemoryStream. A Bitmap built from a stream
-            ' needs that stream open, and Using closes it on return.
-            Dim bitmap = New System.Drawing.Bitmap(CType(bmp, System.Drawing.Image))
-            Return bitmap
+            Using bmp = New System.Drawing.Bitmap(memory)
+                ' Copying detaches the result from the MemoryStream. A Bitmap built from a stream
+                ' needs that stream open, and Using closes it on return.
+                Dim bitmap = New System.Drawing.Bitmap(CType(bmp, System.Drawing.Image))
+                Return bitmap
+            End Using
         End Using
     End Function
 

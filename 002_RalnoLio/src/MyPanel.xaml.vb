@@ -76,11 +76,11 @@ Public Class MyPanel
     End Property
 
     ''' <summary>
-    ''' The getter always returns True, whatever was last set.
+    ''' The getter reads back the stroke the setter chose, so it is True until False is set.
     ''' </summary>
     Public Property Kongxin As Boolean
         Get
-            Return True
+            Return ControlAttachProperty.GetKongxin(VirtualizingItemsControl) = 0
         End Get
         Set(value As Boolean)
             If value Then
@@ -255,13 +255,11 @@ Public Class MyPanel
         End Get
         Set(value As Integer)
             PageIndex = value
+            If _pagerPanel IsNot Nothing Then _pagerPanel.PageIndex = value
         End Set
     End Property
 
-    Dim _DigeOP As Integer = 100
-    ''' <summary>
-    ''' The backing field is Integer, so the getter returns the value rounded to a whole number.
-    ''' </summary>
+    Dim _DigeOP As Double = 100
     Public Property DigeOP As Double
         Get
             Return _DigeOP
@@ -279,10 +277,7 @@ Public Class MyPanel
         End Set
     End Property
 
-    Dim _WenziOP As Integer = 100
-    ''' <summary>
-    ''' The backing field is Integer, so the getter returns the value rounded.
-    ''' </summary>
+    Dim _WenziOP As Double = 100
     Public Property WenziOP As Double
         Get
             Return _WenziOP
@@ -397,11 +392,9 @@ Public Class MyPanel
         Else
 
             Me.HeadTitle.HorizontalAlignment = Windows.HorizontalAlignment.Right
-            ' This margin reads HeadTitle.FontSize before the next lines set it to 30, so it uses
-            ' whatever size the previous SetTag call left.
+            Me.HeadTitle.FontSize = 30
             Me.HeadTitle.Margin = New Windows.Thickness(0, LTmargin, Lmargin / 2 - Me.HeadTitle.FontSize / 2, 0)
             Me.HeadTitle.FontFamily = NowFontFamily
-            Me.HeadTitle.FontSize = 30
 
             Me.HeadTitle.Height = Me.HeadTitle.FontSize * 20
             Me.HeadTitle.Width = Me.HeadTitle.FontSize * 1.2

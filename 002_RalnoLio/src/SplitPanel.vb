@@ -9,10 +9,13 @@ Public Class SplitPanel
     Inherits Panel
 
     Protected Overrides Function MeasureOverride(availableSize As Size) As Size
+        Dim most As New Size(0, 0)
         For Each item In InternalChildren
             DirectCast(item, UIElement).Measure(availableSize)
+            most = New Size(Math.Max(most.Width, item.DesiredSize.Width), Math.Max(most.Height, item.DesiredSize.Height))
         Next
-        Return MyBase.MeasureOverride(availableSize)
+        ' Every child gets an equal share, so the panel asks for the widest child times the count.
+        Return New Size(most.Width * InternalChildren.Count, most.Height)
     End Function
 
     Protected Overrides Function ArrangeOverride(finalSize As Size) As Size
