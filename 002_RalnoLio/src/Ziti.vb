@@ -10,9 +10,9 @@ Public Class Ziti
     Private _Tool As Integer = 0
     Private _Shuti As Integer = 0
     ''' <summary>
-    ''' The default Path is absolute and only resolves where that file exists.
+    ''' The default Path is the Fonts folder beside the program.
     ''' </summary>
-    Private _Path As String = "D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\硬楷.TTF"
+    Private _Path As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF"
     ''' <summary>
     ''' Size defaults to 30 when the parameterless constructor is used.
     ''' </summary>

@@ -38,7 +38,7 @@ Partial Module Common
     Public TxtPoint As New System.Windows.Point(0, 0) '当前点击位置
     Public IniPath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\Setting.ini" '配置文件路径
     Public PageLoadOk As Boolean = False
-    Public IS0A4 As PageMediaSize = LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4)
+    Public IS0A4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
     Public A4Paper As New Paper With {.Name = "A4"}
     Public A3Paper As New Paper With {.Name = "A3"}
 
@@ -75,7 +75,7 @@ Partial Module Common
                                     }
 
     Public yingK As New S_Ziti With {.Id = 0, .Name = "楷书",
-                                        .FFP = "D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\硬楷.TTF",
+                                        .FFP = AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF",
                                         .Fsize = 58, .FPoint = New PointF(0, 0), .CSize = New SizeF(50, 50)}
 #End Region
 

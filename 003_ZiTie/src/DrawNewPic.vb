@@ -245,6 +245,8 @@ Public Class DrawNewPic
                             Threading.Thread.Sleep(50)
                         Next
                 End Select
+                bgImg.Dispose()
+                txtImg.Dispose()
                 RaiseEvent ReTest("RunOver")
                 pnG.Dispose()
             End Using
@@ -360,6 +362,7 @@ Public Class DrawNewPic
                         ' diagonals still meet the cell corners.
                         Dim mi As Image = DrawMi(xLen, yLen, xNum, yNum)
                         ReG.DrawImage(mi, New Rectangle(x, y, xLen, yLen), New Rectangle(mi.Width / 3, 0, xLen, yLen), GraphicsUnit.Pixel)
+                        mi.Dispose()
                     Case 2 '有线格
                         For i As Integer = 0 To yNum
                             ReG.DrawLine(dPen, x, y + i * NowGongju.GSize.Height, xLen + x, y + i * NowGongju.GSize.Height)
@@ -437,6 +440,7 @@ Public Class DrawNewPic
         Catch ex As Exception
 
         End Try
+        mG.Dispose()
 
         Return mBmp
     End Function
@@ -607,7 +611,9 @@ Public Class DrawNewPic
                 Case 1
                     Using mGP As GraphicsPath = GetStringPath(Mid(_Wenzi, i + 1, 1), StringSize, ra, tFont, sf)
                         tG.SmoothingMode = SmoothingMode.HighQuality
-                        tG.DrawPath(New Pen(fBrush.Color), mGP) '// 轮廓线  
+                        Using oPen As New Pen(fBrush.Color)
+                            tG.DrawPath(oPen, mGP) '// 轮廓线  
+                        End Using
                     End Using
             End Select
         Next
@@ -616,6 +622,7 @@ Public Class DrawNewPic
             tBmp.Save("D:\PicTemp\txt.png")
         Catch ex As Exception
         End Try
+        tG.Dispose()
 
         Return tBmp
     End Function

@@ -208,7 +208,7 @@ Public Class ScrollBox
                     ' Number of pages needed. With 25 characters and 20 cells, Ceiling(1.25) = 2.
                     ' An empty string gives 0.
                     Dim ys As Integer = Math.Ceiling(Len(str) / (_XYN.Xnum * _XYN.Ynum)) '求模
-                    child.Pindex = ys
+                    child.Pindex = CtrlBox.Children.IndexOf(child)
                     child.DataSource = mystr
                     child.XyNum = _XYN
                 End If
@@ -301,9 +301,8 @@ Public Class ScrollBox
     End Sub
     Public Sub ModiAllPage(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige, w As Thickness, k As Boolean, b As Integer, z As Integer)
         Try
-            ' A zero cell height returns here before "ModiOk" is raised, so waiters on that event
-            ' get nothing.
-            If ss.Height = 0 Then Return
+            ' A zero cell height changes no page, but "ModiOk" is still raised.
+            If ss.Height = 0 Then Exit Try
             For Each child As MyPanel In CtrlBox.Children
                 If child IsNot Nothing Then
                     child.PWidth = ps.Width
@@ -471,10 +470,10 @@ Public Class ScrollBox
 
             If pdlg.ShowDialog() = True Then
 
-                ' The size is read from the default queue's A4 entry, not from the printer chosen
-                ' in the dialog. With no A4 entry, s4 is Nothing and the call ends in the catch.
-                Dim mediaSizes = LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability
-                Dim s4 = mediaSizes.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4)
+                ' The size is read from the A4 entry of the printer chosen in the dialog, or is the
+                ' standard A4 size when that printer lists none.
+                Dim mediaSizes = pdlg.PrintQueue.GetPrintCapabilities().PageMediaSizeCapability
+                Dim s4 = If(mediaSizes.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4), IS0A4)
                 Dim pms As PageMediaSize
 
                 ' FX True swaps width and height for landscape.
@@ -499,7 +498,7 @@ Public Class ScrollBox
         End Try
     End Sub
     Private Sub DoPrint(ByVal pdlg As PrintDialog, ByVal paginator As DocumentPaginator)
-        Dim mediaSizes2 = LocalPrintServer.GetDefaultPrintQueue().GetPrintCapabilities().PageMediaSizeCapability
+        Dim mediaSizes2 = pdlg.PrintQueue.GetPrintCapabilities().PageMediaSizeCapability
         Dim s3 = mediaSizes2.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4)
         pdlg.PrintTicket.PageBorderless = PageBorderless.Unknown
         ' This is the job name shown in the print queue.
@@ -541,6 +540,7 @@ Public Class ScrollBox
             End If
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
+            MsgBox(ex.Message.ToString)
         End Try
     End Sub
 

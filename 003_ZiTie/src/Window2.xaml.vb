@@ -30,19 +30,19 @@ Partial Public Class Window2
         AddHandler Loaded, AddressOf VirtualizingPagerPanelWindowLoaded
 
         ' Only the first family found in each font file is kept.
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\硬楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\硬行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\硬行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\软楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\软行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\软行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\毛楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\毛行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\毛行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\Fonts\隶书.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\隶书.TTF")(0))
 
     End Sub
 
@@ -88,8 +88,7 @@ Partial Public Class Window2
         VirtualizingItemsControl.FontSize = 20
         Try
             ' fi is shared with TestText_MouseUp and points one past the font TestText shows.
-            ' After one click TestText has Flist(0) and this uses Flist(1). Once fi reaches
-            ' Flist.Count this throws, the message is shown, and the direction is not toggled.
+            ' After one click TestText has Flist(0) and this uses Flist(1).
             VirtualizingItemsControl.FontFamily = Flist(fi)
 
             ' Each click flips the direction; ChildWidth is 100 either way.
@@ -128,9 +127,8 @@ Partial Public Class Window2
     Private Sub TestText_MouseUp(sender As Object, e As Input.MouseButtonEventArgs)
         Try
             TestText.Font = Flist(fi)
-            ' fi only moves after a successful assignment. From 10 on, every click throws and fi
-            ' stays put.
-            fi += 1
+            ' fi only moves after a successful assignment, and goes back to 0 after the last font.
+            fi = (fi + 1) Mod Flist.Count
 
         Catch ex As Exception
             MsgBox(ex.ToString)

@@ -24,7 +24,7 @@ Partial Public Class Window3
     Delegate Sub InputHandler()
     Dim str As String = "致用户：            感谢使用本软件，若您在使用过程中发现有不足或需改进，可微信于我。若您觉得本软件还不错，请帮助我推广和宣传。本人深表感谢               青山居士敬上"
     Dim SourStr As New List(Of String)
-    Dim pagesize As PageMediaSize = LocalPrintServer.GetDefaultPrintQueue.GetPrintCapabilities.PageMediaSizeCapability.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4)
+    Dim pagesize As PageMediaSize = IS0A4
     Dim psize As PageMediaSize = New PageMediaSize(pagesize.Width, pagesize.Height)
     Dim Flist As New List(Of FontFamily)
     Dim xYnum As New XYN(12, 17)
@@ -120,7 +120,7 @@ Partial Public Class Window3
             p_new.XyNum = p.Num '赋值新窗口的x属性
             p_new.Width = p.WH.Width '赋值新窗口的宽度
             p_new.Height = p.WH.Height '赋值新窗口的高度
-            p_new.Text = TxtCon.Text
+            p_new.Text = str
             p_new.FontF = nowF
             p_new.Fsize = z.Size
             p_new.Csize = New Size(np.SWH.Width, np.SWH.Height)
@@ -546,12 +546,8 @@ Partial Public Class Window3
     Private Sub CommandBinding_CanExecute(sender As Object, e As CanExecuteRoutedEventArgs)
         Trace.WriteLine(e.Command)
         e.Handled = True
-        Dim a As String = System.Windows.Forms.Clipboard.GetText()
-        Dim r As New Regex("\s")
-        Dim b As String = r.Replace(a, "□")
-        TxtCon.SelectedText = b '插入文本
-        TxtCon.SelectionStart += Len(b)         '设置插入符位置
-        TxtCon.SelectionLength = 0
+        ' Only answers whether there is text to paste; CommandBinding_Executed inserts it.
+        e.CanExecute = System.Windows.Forms.Clipboard.ContainsText()
     End Sub
 
     ''' <summary>
