@@ -137,11 +137,7 @@ Public Class MyJson
 
     Private Function GetTxt() As String
         Dim str As String = ""
-        Try
-            str = IO.File.ReadAllText(_Path)
-        Catch ex As Exception
-            Throw
-        End Try
+        str = IO.File.ReadAllText(_Path)
         Return str
     End Function
 End Class

@@ -159,7 +159,6 @@ Public Class MyReplace
                 l.Add(Trim(s))
             Next
             re = ""
-            Dim Tem = ""
             For Each t As String In l.Distinct
                 If Len(t) > 3 Then
                     If Not (Left(t, 1) = "." Or Left(t, 1) = "-" Or Right(t, 1) = "." Or Right(t, 1) = "-") Then

@@ -205,9 +205,6 @@ Public Class ScrollBox
 
                         mystr.Add(s1)
                     Next
-                    ' Number of pages needed. With 25 characters and 20 cells, Ceiling(1.25) = 2.
-                    ' An empty string gives 0.
-                    Dim ys As Integer = Math.Ceiling(Len(str) / (_XYN.Xnum * _XYN.Ynum)) '求模
                     child.Pindex = CtrlBox.Children.IndexOf(child)
                     child.DataSource = mystr
                     child.XyNum = _XYN
