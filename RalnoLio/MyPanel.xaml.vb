@@ -4,7 +4,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media
 Imports CyvoTo
-Imports FenmetraControls
 
 ''' <summary>
 ''' MyPanel.xaml 的交互逻辑

@@ -1,6 +1,5 @@
 Imports RalnoLio
 Imports CyvoTo
-Imports FenmetraControls
 Imports System.Drawing
 Imports System.Windows
 Imports System.Windows.Ink
