@@ -7,7 +7,7 @@ Public Class Ford
     ''' <summary>
     ''' Creates the folder and any missing parents.
     ''' </summary>
-    Sub BulidMoreFord(ByVal path As String)
+    Sub BuildMoreFord(ByVal path As String)
         IO.Directory.CreateDirectory(path)
     End Sub
 

@@ -86,7 +86,7 @@ Public Class MyReplace
     ''' True when any single character is a word character, "|", "." or "_". The pattern is
     ''' unanchored, so other characters elsewhere do not make it False.
     ''' </summary>
-    Function vilidate(ByVal InputStr) As Boolean
+    Function validate(ByVal InputStr) As Boolean
 
         Dim RegxStr As String = ("\w|[\|]|[\.]|[_]")
 
@@ -94,9 +94,9 @@ Public Class MyReplace
         Dim RegxEx As New System.Text.RegularExpressions.Regex(RegxStr)
 
         If RegxEx.IsMatch(InputStr) Then
-            vilidate = True
+            validate = True
         Else
-            vilidate = False
+            validate = False
         End If
     End Function
 

@@ -31,7 +31,7 @@ Public Class GridPanel
     ''' <summary>
     ''' A4纸大小
     ''' </summary>
-    Public IS0A4 As System.Printing.PageMediaSize =
+    Public ISOA4 As System.Printing.PageMediaSize =
 New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
 
 
@@ -52,9 +52,9 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
         End Set
     End Property
     ''' <summary>
-    ''' IS0A4 is declared above, so it is already set here.
+    ''' ISOA4 is declared above, so it is already set here.
     ''' </summary>
-    Private _Psize As System.Windows.Size = New Size(IS0A4.Width, IS0A4.Height)
+    Private _Psize As System.Windows.Size = New Size(ISOA4.Width, ISOA4.Height)
 
     ''' <summary>
     ''' 字体
@@ -497,8 +497,8 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
         InitializeComponent()
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
-        Me.Width = (IS0A4.Width)
-        Me.Height = (IS0A4.Height)
+        Me.Width = (ISOA4.Width)
+        Me.Height = (ISOA4.Height)
         Csize = New Size(0.5 * 120, 0.5 * 120)
         ' The constructor builds no boxes. The grid stays empty until XyNum, ShuXie or Fangxiang
         ' is set.
@@ -550,7 +550,7 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
             Dim s = System.AppDomain.CurrentDomain.BaseDirectory + "\我的字帖\" + n
             Exit Sub
         End If
-        bt.RenderVisaulToBitmap(System.AppDomain.CurrentDomain.BaseDirectory + "\我的字帖\" + n + ".png ", NewZitie, 300)
+        bt.RenderVisualToBitmap(System.AppDomain.CurrentDomain.BaseDirectory + "\我的字帖\" + n + ".png ", NewZitie, 300)
     End Sub
     ''' <summary>
     ''' 保存内存图片
@@ -572,10 +572,10 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
         Dim bt As New GridToBmp
         Dim M As New CyvoTo.Ford
         ' The folder is created before rendering so that the file has a place to be written.
-        M.BulidMoreFord(path)
+        M.BuildMoreFord(path)
 
 
-        bt.RenderVisaulToBitmap(path + "\" + p + ".png ", NewZitie, 300)
+        bt.RenderVisualToBitmap(path + "\" + p + ".png ", NewZitie, 300)
     End Sub
 
     Public Property SetLab As String
@@ -593,14 +593,14 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
     Private Sub SetTag()
 
         ' This is the free space on each side of the grid after taking off 20. With A4 portrait
-        ' (about 793.7×1122.5) and 12×16 boxes of 60, widthX ≈ 26.9 and heigthY ≈ 71.3, so the
+        ' (about 793.7×1122.5) and 12×16 boxes of 60, widthX ≈ 26.9 and heightY ≈ 71.3, so the
         ' labels go above and below the grid.
         Dim widthX As Double = (_Psize.Width - _XyNum.Xnum * _Csize.Width - 20) / 2
-        Dim heigthY As Double = (_Psize.Height - _XyNum.Ynum * _Csize.Height - 20) / 2
+        Dim heightY As Double = (_Psize.Height - _XyNum.Ynum * _Csize.Height - 20) / 2
 
-        If widthX < heigthY Then
+        If widthX < heightY Then
             HeadTitle.HorizontalAlignment = HorizontalAlignment.Center
-            HeadTitle.Margin = New Thickness(0, heigthY / 2, 0, 0)
+            HeadTitle.Margin = New Thickness(0, heightY / 2, 0, 0)
             HeadTitle.FontFamily = FontF
             HeadTitle.FontSize = 24
             ' FontSize is set first so that the width is based on 24.
@@ -613,20 +613,20 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
             Footnote.Height = Footnote.FontSize * 1.5
             Footnote.HorizontalAlignment = HorizontalAlignment.Left
 
-            Footnote.Margin = New Thickness(widthX, 0, 0, heigthY - (Footnote.FontSize * 1.5))
+            Footnote.Margin = New Thickness(widthX, 0, 0, heightY - (Footnote.FontSize * 1.5))
             Footnote.Text = "本页字体：" + _SetLab
             Footnote.VerticalAlignment = VerticalAlignment.Bottom
 
             FootUrl.HorizontalAlignment = HorizontalAlignment.Right
             FootUrl.VerticalAlignment = VerticalAlignment.Bottom
             FootUrl.FontSize = 12
-            FootUrl.Margin = New Thickness(0, 0, widthX, heigthY - (Footnote.FontSize * 1.5))
+            FootUrl.Margin = New Thickness(0, 0, widthX, heightY - (Footnote.FontSize * 1.5))
             Dim rt As New RotateTransform(0)
             FootUrl.RenderTransform = rt
         Else
             HeadTitle.HorizontalAlignment = HorizontalAlignment.Right
             HeadTitle.FontSize = 30
-            HeadTitle.Margin = New Thickness(0, heigthY, (widthX / 2) - (HeadTitle.FontSize / 2), 0)
+            HeadTitle.Margin = New Thickness(0, heightY, (widthX / 2) - (HeadTitle.FontSize / 2), 0)
             HeadTitle.FontFamily = FontF
             HeadTitle.Height = HeadTitle.FontSize * 20
             HeadTitle.Width = HeadTitle.FontSize * 1.2
@@ -638,10 +638,10 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
 
             Footnote.HorizontalAlignment = HorizontalAlignment.Left
 
-            Footnote.Margin = New Thickness(widthX - Me.FontSize * 2, 0, 0, heigthY)
+            Footnote.Margin = New Thickness(widthX - Me.FontSize * 2, 0, 0, heightY)
             Footnote.Text = "本页字体" + _SetLab
 
-            FootUrl.Margin = New Thickness(0, 0, widthX - FootUrl.Width - FootUrl.Height, heigthY + FootUrl.Width)
+            FootUrl.Margin = New Thickness(0, 0, widthX - FootUrl.Width - FootUrl.Height, heightY + FootUrl.Width)
             Dim rt As New RotateTransform(90)
             FootUrl.RenderTransform = rt
 

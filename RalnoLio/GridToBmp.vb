@@ -14,20 +14,18 @@ Public Class GridToBmp
     ''' 将Grid范围内的数据放到图片中，由path保存为png文件。
     ''' </summary>
     ''' <param name="path"></param>
-    ''' <param name="vsual"></param>
+    ''' <param name="visual"></param>
     ''' <param name="dpi"></param>
-    Public Sub RenderVisaulToBitmap(path As String, vsual As Controls.Grid, dpi As Integer)
+    Public Sub RenderVisualToBitmap(path As String, visual As Controls.Grid, dpi As Integer)
         ' FileMode.Create replaces any existing file at path.
         Using m_FileStream As New FileStream(path, FileMode.Create)
             ' Pixel size is ActualWidth times dpi over the system LogPixels. For example, 200 wide at
             ' dpi 300 with LogPixels 96 gives 625 pixels, so the grid must already be laid out.
-            Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
-            bmp.Render(vsual)
+            Dim bmp As New RenderTargetBitmap(Math.Round(visual.ActualWidth * dpi / getLogPixels), Math.Round(visual.ActualHeight * dpi / getLogPixels), dpi, dpi, PixelFormats.Pbgra32)
+            bmp.Render(visual)
             Dim v As New PngBitmapEncoder
             v.Frames.Add(BitmapFrame.Create(bmp))
             v.Save(m_FileStream)
-            m_FileStream.Close()
-            m_FileStream.Dispose()
         End Using
     End Sub
 
@@ -35,39 +33,36 @@ Public Class GridToBmp
     ''' 将Grid范围内的数据放到图片中，由path保存为png文件。
     ''' </summary>
     ''' <param name="path"></param>
-    ''' <param name="vsual"></param>
+    ''' <param name="visual"></param>
     ''' <param name="dpi"></param>
-    Public Function VisaulToBitmap(path As String, vsual As Controls.Grid, dpi As Integer) As Boolean
-        ' Produces the same file as RenderVisaulToBitmap. It returns True whenever it completes,
+    Public Function VisualToBitmap(path As String, visual As Controls.Grid, dpi As Integer) As Boolean
+        ' Produces the same file as RenderVisualToBitmap. It returns True whenever it completes,
         ' and failures arrive as exceptions instead.
         Using m_FileStream As New FileStream(path, FileMode.Create)
-            Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
-            bmp.Render(vsual)
+            Dim bmp As New RenderTargetBitmap(Math.Round(visual.ActualWidth * dpi / getLogPixels), Math.Round(visual.ActualHeight * dpi / getLogPixels), dpi, dpi, PixelFormats.Pbgra32)
+            bmp.Render(visual)
             Dim v As BitmapEncoder
             v = New PngBitmapEncoder
             v.Frames.Add(BitmapFrame.Create(bmp))
             v.Save(m_FileStream)
-            m_FileStream.Close()
-            m_FileStream.Dispose()
         End Using
         Return True
     End Function
 
-    Public Function RenderVisaulToMem(vsual As Controls.Grid, dpi As Integer)
+    Public Function RenderVisualToMem(visual As Controls.Grid, dpi As Integer)
         '内存文件
         Dim bitimage As New BitmapImage
         ' Any failure is swallowed and Nothing is returned.
         Try
-            Dim bmp As New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
+            Dim bmp As New RenderTargetBitmap(Math.Round(visual.ActualWidth * dpi / getLogPixels), Math.Round(visual.ActualHeight * dpi / getLogPixels), dpi, dpi, PixelFormats.Pbgra32)
             '将呈现对象转换为图片
-            bmp.Render(vsual)
+            bmp.Render(visual)
             Dim v As BitmapEncoder
             v = New PngBitmapEncoder
             v.Frames.Add(BitmapFrame.Create(bmp))
             Using stream_m As Stream = New MemoryStream
                 v.Save(stream_m)
                 ' The encoder leaves the stream at its end, so rewind before the image reads it.
-                stream_m.Seek(0, SeekOrigin.Begin)
                 stream_m.Position = 0
 
                 bitimage.BeginInit()
@@ -83,9 +78,9 @@ Public Class GridToBmp
         Return bitimage
     End Function
 
-    Public Function BitmapImage2Bitmap(vsual As Controls.Grid, dpi As Integer) As System.Drawing.Bitmap
-        Dim renderTarget = New RenderTargetBitmap(Math.Round(vsual.ActualWidth * dpi / getLogPiex), Math.Round(vsual.ActualHeight * dpi / getLogPiex), dpi, dpi, PixelFormats.Pbgra32)
-        renderTarget.Render(vsual)
+    Public Function BitmapImage2Bitmap(visual As Controls.Grid, dpi As Integer) As System.Drawing.Bitmap
+        Dim renderTarget = New RenderTargetBitmap(Math.Round(visual.ActualWidth * dpi / getLogPixels), Math.Round(visual.ActualHeight * dpi / getLogPixels), dpi, dpi, PixelFormats.Pbgra32)
+        renderTarget.Render(visual)
         ' Save to encoder (Bitmap Byte Format)
         Dim bitmapCodec = New BmpBitmapEncoder()
         bitmapCodec.Frames.Add(BitmapFrame.Create(renderTarget))
@@ -96,8 +91,7 @@ Public Class GridToBmp
             Using bmp = New System.Drawing.Bitmap(memory)
                 ' Copying detaches the result from the MemoryStream. A Bitmap built from a stream
                 ' needs that stream open, and Using closes it on return.
-                Dim bitmap = New System.Drawing.Bitmap(CType(bmp, System.Drawing.Image))
-                Return bitmap
+                Return New System.Drawing.Bitmap(bmp)
             End Using
         End Using
     End Function
@@ -106,34 +100,34 @@ Public Class GridToBmp
     ''' Reads the desktop DPI from the current user's registry. AppliedDPI is tried only when the
     ''' Desktop key itself is missing, and a missing value or any error leaves 96.
     ''' </summary>
-    Private Shared Function getLogPiex() As Single
+    Private Shared Function getLogPixels() As Single
         Dim value As Single = 96
 
         Try
-            Dim registryKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
+            Dim currentUser As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser
 
-            Dim registryKey2 As Microsoft.Win32.RegistryKey = registryKey.OpenSubKey("Control Panel\Desktop")
+            Dim desktopKey As Microsoft.Win32.RegistryKey = currentUser.OpenSubKey("Control Panel\Desktop")
 
-            If registryKey2 IsNot Nothing Then
-                Dim value2 As Object = registryKey2.GetValue("LogPixels")
+            If desktopKey IsNot Nothing Then
+                Dim logPixels As Object = desktopKey.GetValue("LogPixels")
 
-                If value2 IsNot Nothing Then
-                    value = Single.Parse(value2.ToString())
+                If logPixels IsNot Nothing Then
+                    value = Single.Parse(logPixels.ToString())
                 End If
 
-                registryKey2.Close()
+                desktopKey.Close()
             Else
 
-                registryKey2 = registryKey.OpenSubKey("Control Panel\Desktop\WindowMetrics")
+                desktopKey = currentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")
 
-                If registryKey2 IsNot Nothing Then
-                    Dim value3 As Object = registryKey2.GetValue("AppliedDPI")
+                If desktopKey IsNot Nothing Then
+                    Dim appliedDpi As Object = desktopKey.GetValue("AppliedDPI")
 
-                    If value3 IsNot Nothing Then
-                        value = Single.Parse(value3.ToString())
+                    If appliedDpi IsNot Nothing Then
+                        value = Single.Parse(appliedDpi.ToString())
                     End If
 
-                    registryKey2.Close()
+                    desktopKey.Close()
                 End If
 
             End If

@@ -424,7 +424,7 @@ Public Class MyPanel
         If id <= 0 Then
             Dim path As String = System.AppDomain.CurrentDomain.BaseDirectory & "\我的字帖\" & timenow
         Else
-            m_gtb.RenderVisaulToBitmap(System.AppDomain.CurrentDomain.BaseDirectory & "\我的字帖\" & timenow & ".png ", NewZitie, 300)
+            m_gtb.RenderVisualToBitmap(System.AppDomain.CurrentDomain.BaseDirectory & "\我的字帖\" & timenow & ".png ", NewZitie, 300)
         End If
 
     End Sub
@@ -436,10 +436,10 @@ Public Class MyPanel
     Public Sub SaveBtm(ByVal p As String, ByVal path As String)
         Dim m_gtb As GridToBmp = New GridToBmp
         Dim m_ford As Ford = New Ford
-        m_ford.BulidMoreFord(path)
+        m_ford.BuildMoreFord(path)
 
 
-        m_gtb.RenderVisaulToBitmap(path & "\" & p & ".png ", NewZitie, 300)
+        m_gtb.RenderVisualToBitmap(path & "\" & p & ".png ", NewZitie, 300)
 
     End Sub
     Private Sub NewZitie_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles NewZitie.SizeChanged

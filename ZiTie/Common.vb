@@ -57,7 +57,7 @@ Partial Module Common
             Case 0
                 Select Case F
                     Case 0
-                        Ps.WH = New SizeF(IS0A4.Width, IS0A4.Height)
+                        Ps.WH = New SizeF(ISOA4.Width, ISOA4.Height)
                         Select Case t
                             Case 0 '硬笔
                                 Select Case g
@@ -115,7 +115,7 @@ Partial Module Common
                                 End Select
                         End Select
                     Case 1
-                        Ps.WH = New SizeF(IS0A4.Height, IS0A4.Width)
+                        Ps.WH = New SizeF(ISOA4.Height, ISOA4.Width)
                         Select Case t
                             Case 0 '硬笔
                                 Select Case g
@@ -176,7 +176,7 @@ Partial Module Common
             Case 1
                 Select Case F
                     Case 1
-                        Ps.WH = New SizeF(IS0A4.Width * 2, IS0A4.Height)
+                        Ps.WH = New SizeF(ISOA4.Width * 2, ISOA4.Height)
                         Select Case t
                             Case 0 '硬笔
                                 Select Case g
@@ -234,7 +234,7 @@ Partial Module Common
                                 End Select
                         End Select
                     Case 0
-                        Ps.WH = New SizeF(IS0A4.Height, IS0A4.Width * 2)
+                        Ps.WH = New SizeF(ISOA4.Height, ISOA4.Width * 2)
                         Select Case t
                             Case 0 '硬笔
                                 Select Case g

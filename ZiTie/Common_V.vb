@@ -37,7 +37,7 @@ Partial Module Common
     Public TxtPoint As New System.Windows.Point(0, 0) '当前点击位置
     Public IniPath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\Setting.ini" '配置文件路径
     Public PageLoadOk As Boolean = False
-    Public IS0A4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
+    Public ISOA4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
     Public A4Paper As New Paper With {.Name = "A4"}
     Public A3Paper As New Paper With {.Name = "A3"}
 

@@ -52,7 +52,7 @@ Public Class ScrollBox
 
         End Try
     End Sub
-    Public Sub Remove_MoreThen(ByVal n As Integer)
+    Public Sub Remove_MoreThan(ByVal n As Integer)
         Try
             ' Keeps the first n entries. If n is at or past the count, nothing runs.
             For i = n To ObjArr.Count - 1
@@ -232,7 +232,7 @@ Public Class ScrollBox
             End If
         Next
     End Sub
-    Public Sub ModiFont(ByVal PageS As System.Drawing.Size, XyNum As XYN, f As FontFamily, SingelS As System.Drawing.Size, ByVal size As Double, wy As Thickness, b As Integer, z As Integer)
+    Public Sub ModiFont(ByVal PageS As System.Drawing.Size, XyNum As XYN, f As FontFamily, SingleS As System.Drawing.Size, ByVal size As Double, wy As Thickness, b As Integer, z As Integer)
         For Each e As GridPanel In CtrlBox.Children
             If e IsNot Nothing Then
                 e.XyNum = XyNum
@@ -240,7 +240,7 @@ Public Class ScrollBox
                 e.FontF = f
                 e.Fsize = size
                 e.Weiyi = wy
-                e.Csize = New Windows.Size(SingelS.Width, SingelS.Height)
+                e.Csize = New Windows.Size(SingleS.Width, SingleS.Height)
                 e.SetLab = GetZitiName(b, z)
                 ' Lets pending work run between pages. ReEv drives the loading flag polled by
                 ' Tout.
@@ -256,11 +256,11 @@ Public Class ScrollBox
         IsEveing = b
     End Sub
 
-    Public Sub ModiMige(d As Integer, XyNum As XYN, SingelS As System.Drawing.Size)
+    Public Sub ModiMige(d As Integer, XyNum As XYN, SingleS As System.Drawing.Size)
         For Each e As GridPanel In CtrlBox.Children
             If e IsNot Nothing Then
                 e.Dige = d
-                e.Csize = New Windows.Size(SingelS.Width, SingelS.Height)
+                e.Csize = New Windows.Size(SingleS.Width, SingleS.Height)
                 e.XyNum = XyNum
             End If
         Next
@@ -470,7 +470,7 @@ Public Class ScrollBox
                 ' The size is read from the A4 entry of the printer chosen in the dialog, or is the
                 ' standard A4 size when that printer lists none.
                 Dim mediaSizes = pdlg.PrintQueue.GetPrintCapabilities().PageMediaSizeCapability
-                Dim s4 = If(mediaSizes.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4), IS0A4)
+                Dim s4 = If(mediaSizes.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4), ISOA4)
                 Dim pms As PageMediaSize
 
                 ' FX True swaps width and height for landscape.
@@ -614,7 +614,7 @@ Public Class ScrollBox
     ''' completion signal. The delay yields first. The update then runs at SystemIdle, after all
     ''' other pending dispatcher work.
     ''' </summary>
-    Public Async Sub AsynModi(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige,
+    Public Async Sub AsyncModi(ps As System.Drawing.SizeF, ss As System.Drawing.SizeF, ws As System.Drawing.SizeF, _XYN As XYN, fx As Boolean, f As FontFamily, str As String, fs As Double, dg As P_Dige,
     w As Thickness, k As Boolean, b As Integer, z As Integer)
         Await Task.Delay(10)
         ThreadPool.QueueUserWorkItem(Sub() Application.Current.Dispatcher.BeginInvoke(DispatcherPriority.SystemIdle, New Action(Sub() ModiAllPage(ps, ss, ws, _XYN, fx, f, str, fs, dg, w, k, b, z))))

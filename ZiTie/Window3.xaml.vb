@@ -18,13 +18,13 @@ Imports System.ComponentModel
 
 Partial Public Class Window3
     Inherits WindowBase
-    Delegate Sub WatitHandler(s As Boolean)
+    Delegate Sub WaitHandler(s As Boolean)
     Delegate Sub PageHandler()
     Delegate Sub ComboBoxHandler()
     Delegate Sub InputHandler()
     Dim str As String = "致用户：            感谢使用本软件，若您在使用过程中发现有不足或需改进，可微信于我。若您觉得本软件还不错，请帮助我推广和宣传。本人深表感谢               青山居士敬上"
     Dim SourStr As New List(Of String)
-    Dim pagesize As PageMediaSize = IS0A4
+    Dim pagesize As PageMediaSize = ISOA4
     Dim psize As PageMediaSize = New PageMediaSize(pagesize.Width, pagesize.Height)
     Dim Flist As New List(Of FontFamily)
     Dim xYnum As New XYN(12, 17)
@@ -448,10 +448,10 @@ Partial Public Class Window3
                 Dim h0 As New ComboBoxHandler(AddressOf bindUserType)
                 Dispatcher.Invoke(h0)
             Case "ShowLoading"
-                Dim h As New WatitHandler(AddressOf WaitShow)
+                Dim h As New WaitHandler(AddressOf WaitShow)
                 Dispatcher.Invoke(h, True)
             Case "HideLoading"
-                Dim h As New WatitHandler(AddressOf WaitShow)
+                Dim h As New WaitHandler(AddressOf WaitShow)
                 Dispatcher.Invoke(h, False)
         End Select
     End Sub

@@ -42,7 +42,7 @@ Public Class MyReplaceTests
 
     <Fact>
     Public Sub Vilidate_NeedsOneWordCharacterBarDotOrUnderscore()
-        Assert.True(R.vilidate("#.#"))
-        Assert.False(R.vilidate("#-#"))
+        Assert.True(R.validate("#.#"))
+        Assert.False(R.validate("#-#"))
     End Sub
 End Class
