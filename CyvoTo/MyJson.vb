@@ -96,7 +96,7 @@ Public Class MyJson
             If Key <> "" Then des.TheKay = Key
             json = des.ReadStrFn()
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         Return json
     End Function

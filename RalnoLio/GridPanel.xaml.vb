@@ -253,11 +253,7 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
                     ' when a set switches between the two groups.
                     NewDige = 1
             End Select
-            If OldDige = NewDige Then
-                DigeRe = False
-            Else
-                DigeRe = True
-            End If
+            DigeRe = OldDige <> NewDige
 
 
             OldDige = NewDige
@@ -343,9 +339,6 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
                 g.ColumnDefinitions.RemoveAt(0)
             Next
         End If
-        For i As Integer = 0 To g.RowDefinitions.Count - 1
-
-        Next
     End Sub
 
     ''' <summary>
@@ -430,7 +423,7 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
                 End If
 
             Catch ex As Exception
-                Trace.WriteLine(ex.Message.ToString)
+                Trace.WriteLine(ex.Message)
             End Try
             Dim m As New DoEvents
             AddHandler m.ReEv, AddressOf DoE_ReEv
@@ -497,8 +490,8 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
         InitializeComponent()
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
-        Me.Width = (ISOA4.Width)
-        Me.Height = (ISOA4.Height)
+        Me.Width = ISOA4.Width
+        Me.Height = ISOA4.Height
         Csize = New Size(0.5 * 120, 0.5 * 120)
         ' The constructor builds no boxes. The grid stays empty until XyNum, ShuXie or Fangxiang
         ' is set.
@@ -547,7 +540,6 @@ New System.Printing.PageMediaSize(System.Printing.PageMediaSizeName.ISOA4, 210 /
         Dim bt As New GridToBmp
         ' A non-positive id saves nothing.
         If id <= 0 Then
-            Dim s = System.AppDomain.CurrentDomain.BaseDirectory + "\我的字帖\" + n
             Exit Sub
         End If
         bt.RenderVisualToBitmap(System.AppDomain.CurrentDomain.BaseDirectory + "\我的字帖\" + n + ".png ", NewZitie, 300)

@@ -421,9 +421,7 @@ Public Class MyPanel
         ' file name.
         Dim timenow As String = Format(Now, "yyyyMMddHHmmss")
         Dim m_gtb As GridToBmp = New GridToBmp
-        If id <= 0 Then
-            Dim path As String = System.AppDomain.CurrentDomain.BaseDirectory & "\我的字帖\" & timenow
-        Else
+        If id > 0 Then
             m_gtb.RenderVisualToBitmap(System.AppDomain.CurrentDomain.BaseDirectory & "\我的字帖\" & timenow & ".png ", NewZitie, 300)
         End If
 

@@ -248,7 +248,6 @@ Public Class DrawNewPic
                 bgImg.Dispose()
                 txtImg.Dispose()
                 RaiseEvent ReTest("RunOver")
-                pnG.Dispose()
             End Using
             pnBmp.Dispose()
         Catch ex As Exception
@@ -400,7 +399,6 @@ Public Class DrawNewPic
                 ReG.DrawString("易字帖-字帖生成打印软件  http://www.copybook.example",
                                wFont, fBrush, New PointF(x, y + yLen + 16))
 
-                ReG.Dispose()
             End Using
         Catch ex As Exception
             Trace.Write(ex.ToString)

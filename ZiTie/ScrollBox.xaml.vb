@@ -84,10 +84,10 @@ Public Class ScrollBox
             If Not TypeOf f Is MyPanel Then
                 o.Pindex = i - 1
                 CtrlBox.Children.Add(o)
-                CtrlBox.RegisterName(ChildrenType & CStr(i), o)
+                CtrlBox.RegisterName(Tname, o)
             End If
         Catch ex As Exception
-            Trace.WriteLine(ex.Message.ToString)
+            Trace.WriteLine(ex.Message)
         End Try
     End Sub
     Public Sub AddGp(o As GridPanel, i As Integer)
@@ -98,13 +98,13 @@ Public Class ScrollBox
                 o.Pnum = i - 1
                 AddHandler o.ReEve, AddressOf o_ReEve
                 CtrlBox.Children.Add(o)
-                CtrlBox.RegisterName(ChildrenType & CStr(i), o)
+                CtrlBox.RegisterName(Tname, o)
             End If
             ' Set and reported even when the page already existed.
             _pCount = i
             RaiseEvent ReAction("ModiOk")
         Catch ex As Exception
-            Trace.WriteLine(ex.Message.ToString)
+            Trace.WriteLine(ex.Message)
         End Try
 
     End Sub
@@ -341,7 +341,7 @@ Public Class ScrollBox
                 End If
             Next
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         RaiseEvent ReAction("ModiOk")
     End Sub
@@ -459,8 +459,7 @@ Public Class ScrollBox
                     BtmLi.Add(child.SaveMem)
                 Next
             Else
-                Dim p = CtrlBox.FindName("P" & CStr(id))
-                Dim pp = TryCast(p, GridPanel)
+                Dim pp = TryCast(CtrlBox.FindName("P" & CStr(id)), GridPanel)
                 BtmLi.Add(pp.SaveMem)
             End If
             Dim pdlg As New PrintDialog()
@@ -495,8 +494,6 @@ Public Class ScrollBox
         End Try
     End Sub
     Private Sub DoPrint(ByVal pdlg As PrintDialog, ByVal paginator As DocumentPaginator)
-        Dim mediaSizes2 = pdlg.PrintQueue.GetPrintCapabilities().PageMediaSizeCapability
-        Dim s3 = mediaSizes2.FirstOrDefault(Function(x) x.PageMediaSizeName = PageMediaSizeName.ISOA4)
         pdlg.PrintTicket.PageBorderless = PageBorderless.Unknown
         ' This is the job name shown in the print queue.
         pdlg.PrintDocument(paginator, "Order Document")
@@ -506,7 +503,6 @@ Public Class ScrollBox
             ' The timestamp has one-second resolution, so saving all pages twice in one second
             ' reuses the same folder.
             Dim nowtime = Format(Now, "yyyyMMddHHmmss")
-            Dim isopen As Boolean = False
             Dim fpath As String
             ' All pages go into a timestamped folder numbered from 1. A single page is saved into
             ' the base folder under the timestamp.
@@ -527,17 +523,12 @@ Public Class ScrollBox
             End If
             If MsgBox("字帖已经保存图片路径到：" & fpath & "。" & _
         "是否打开路径查看？", MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
-                isopen = True
-            Else
-                isopen = False
-            End If
-            If isopen = True Then
                 Dim sf As New FordOpen
                 sf.SelectFile(fpath)
             End If
         Catch ex As Exception
             Trace.WriteLine(ex.ToString)
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -102,7 +102,7 @@ Partial Public Class Window2
 
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         TestBlock.FontFamily = Flist(0)
     End Sub

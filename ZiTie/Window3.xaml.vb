@@ -93,7 +93,7 @@ Partial Public Class Window3
                 FontLibTmp(i).Path = FontLibTmp(i).Path.Replace("D:\VS2017\WPF\ZiTie\ZiTie\bin\Release\", AppDomain.CurrentDomain.BaseDirectory)
             Next
         Catch e As Exception
-            MsgBox(e.Message.ToString)
+            MsgBox(e.Message)
         End Try
 
     End Sub
@@ -109,7 +109,7 @@ Partial Public Class Window3
     End Sub
     Private Sub NewLoadPage(n As Integer, p As PaperS)
         ' The font entry must match both the tool and the script index. The first match wins.
-        Dim z As Ziti = FontLibTmp.Find(Function(x) If(x.Tool = Tool And x.Shuti = Ziti, True, False))
+        Dim z As Ziti = FontLibTmp.Find(Function(x) x.Tool = Tool And x.Shuti = Ziti)
         Dim np As PaperS = GetPage(Pid, FId, Tool, DigeType, SxF)
 
         For j = 1 To n
@@ -149,8 +149,7 @@ Partial Public Class Window3
     End Sub
 
     Private Sub Fangxiang_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
-        Dim tmp As Integer = Fangxiang.SelectedIndex
-        Select Case tmp
+        Select Case Fangxiang.SelectedIndex
             ' Only index 0 swaps width and height. Any other index leaves psize as it last was.
             Case 0 '横屏 长宽反
                 psize = New PageMediaSize(pagesize.Height, pagesize.Width)
@@ -300,7 +299,7 @@ Partial Public Class Window3
     Private Sub RePage()
         Try
 
-            Dim z As Ziti = FontLibTmp.Find(Function(x) If(x.Tool = Tool And x.Shuti = Ziti, True, False))
+            Dim z As Ziti = FontLibTmp.Find(Function(x) x.Tool = Tool And x.Shuti = Ziti)
             nowF = Fonts.GetFontFamilies(z.Path)(0) '得到当前字体
             Dim NewP As PaperS = GetPage(Pid, FId, Tool, DigeType, SxF)
             ' A zero cell width or height leaves the current pages untouched, before any division
@@ -318,7 +317,7 @@ Partial Public Class Window3
             Trace.WriteLine(ex.ToString)
         End Try
     End Sub
-    Private Function NewPage()
+    Private Sub NewPage()
         IsEveing = True
         ' Wait is shown before the rebuild is queued, so it appears while the layout work runs.
         Wait.Visibility = Windows.Visibility.Visible
@@ -328,8 +327,7 @@ Partial Public Class Window3
                    New Action(Sub() RePageStr()))
 
                                      End Sub)
-        Return "123"
-    End Function
+    End Sub
 
     Private Sub RePageStr()
 
@@ -362,11 +360,10 @@ Partial Public Class Window3
         Try
 
 
-            Dim z As Ziti = FontLibTmp.Find(Function(x) If(x.Tool = Tool And x.Shuti = Ziti, True, False))
+            Dim z As Ziti = FontLibTmp.Find(Function(x) x.Tool = Tool And x.Shuti = Ziti)
             Trace.WriteLine(z.Path)
             nowF = Fonts.GetFontFamilies(z.Path)(0) '得到当前字体
             '如果出问题，原因是这个字体被另一个程序加载了，这个时候需要加载副本
-            Dim sc As New Size(1, 1)
             Dim NewP As PaperS = GetPage(Pid, FId, Tool, DigeType, SxF)
             Dim d As New DoEvents()
             d.DoEvents()
