@@ -23,8 +23,8 @@ Public Class Win32
         End Sub
 
         Public Sub New(ByVal pt As POINT)
-            Me.X = Convert.ToInt32(pt.X)
-            Me.Y = Convert.ToInt32(pt.Y)
+            Me.X = pt.X
+            Me.Y = pt.Y
         End Sub
     End Structure
 

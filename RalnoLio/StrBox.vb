@@ -19,7 +19,7 @@ Public Class StrBox
     ''' when the class initializes.
     ''' </summary>
     Public Shared ReadOnly DigeProperty As DependencyProperty =
-             DependencyProperty.Register("Dige", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(CObj(1.0)))
+             DependencyProperty.Register("Dige", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(1.0))
 
     ''' <summary>
     ''' XAML and bindings call SetValue directly and skip these wrappers, so logic added to a getter
@@ -38,7 +38,7 @@ Public Class StrBox
     ''' Hidden still reserves layout space for the overlay, unlike Collapsed.
     ''' </summary>
     Public Shared ReadOnly MigeProperty As DependencyProperty =
-             DependencyProperty.Register("Mige", GetType(Visibility), GetType(StrBox), New FrameworkPropertyMetadata(CObj(Visibility.Hidden)))
+             DependencyProperty.Register("Mige", GetType(Visibility), GetType(StrBox), New FrameworkPropertyMetadata(Visibility.Hidden))
 
     Public Property Mige As Visibility
         Get
@@ -50,7 +50,7 @@ Public Class StrBox
     End Property
 
     Public Shared ReadOnly TiangeProperty As DependencyProperty =
-             DependencyProperty.Register("Tiange", GetType(Visibility), GetType(StrBox), New FrameworkPropertyMetadata(CObj(Visibility.Hidden)))
+             DependencyProperty.Register("Tiange", GetType(Visibility), GetType(StrBox), New FrameworkPropertyMetadata(Visibility.Hidden))
 
     Public Property Tiange As Visibility
         Get
@@ -62,7 +62,7 @@ Public Class StrBox
     End Property
 
     Public Shared ReadOnly WeiyiProperty As DependencyProperty =
-             DependencyProperty.Register("Weiyi", GetType(Thickness), GetType(StrBox), New FrameworkPropertyMetadata(CObj(New Thickness(0, 0, 0, 0))))
+             DependencyProperty.Register("Weiyi", GetType(Thickness), GetType(StrBox), New FrameworkPropertyMetadata(New Thickness(0, 0, 0, 0)))
 
     Public Property Weiyi As Thickness
         Get
@@ -83,7 +83,7 @@ Public Class StrBox
     ''' as given.
     ''' </summary>
     Public Shared ReadOnly KongxinProperty As DependencyProperty =
-             DependencyProperty.Register("Kongxin", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(CObj(0.5)))
+             DependencyProperty.Register("Kongxin", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(0.5))
 
     Public Property Kongxin As Double
         Get
@@ -95,7 +95,7 @@ Public Class StrBox
     End Property
 
     Public Shared ReadOnly WenziOpProperty As DependencyProperty =
-         DependencyProperty.Register("WenziOp", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(CObj(1.0)))
+         DependencyProperty.Register("WenziOp", GetType(Double), GetType(StrBox), New FrameworkPropertyMetadata(1.0))
 
     Public Property WenziOp As Double
         Get
@@ -110,7 +110,7 @@ Public Class StrBox
     ''' No validation callback is registered, so an empty string or Nothing is accepted.
     ''' </summary>
     Public Shared ReadOnly InputProperty As DependencyProperty =
-        DependencyProperty.Register("Input", GetType(String), GetType(StrBox), New FrameworkPropertyMetadata(CObj("Q")))
+        DependencyProperty.Register("Input", GetType(String), GetType(StrBox), New FrameworkPropertyMetadata("Q"))
 
     Public Property Input As String
         Get

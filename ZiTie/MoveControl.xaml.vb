@@ -5,7 +5,7 @@ Public Class MoveControl
     ''' Carries only "Top", "Bot", "Left" or "Right"; handlers must match these exact spellings.
     ''' </summary>
     Public Event ReOr(o As String)
-    Private Sub ToYop_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub ToTop_Click(sender As Object, e As RoutedEventArgs)
         RaiseEvent ReOr("Top")
     End Sub
 

@@ -11,7 +11,7 @@ Public Class Page
     ''' Backed by Width, not _pWidth. Width is NaN until assigned and CInt cannot convert NaN, so
     ''' assign before reading. CInt rounds half to even: 210.5 gives 210.
     ''' </summary>
-    Public Property pWidht As Integer
+    Public Property pWidth As Integer
         Get
             Return CInt(Me.Width)
         End Get
@@ -25,7 +25,7 @@ Public Class Page
     ''' <remarks></remarks>
     Private _pHeight As Integer = A4.pHeight
     ''' <summary>
-    ''' Same rule as pWidht, backed by Height.
+    ''' Same rule as pWidth, backed by Height.
     ''' </summary>
     Public Property pHeight As Integer
         Get
