@@ -429,8 +429,7 @@ Public Class ScrollBox
         ImgList.Clear()
         For i = 0 To CtrlBox.Children.Count - 1
             Try
-                Dim sws = New BitMapLi((TryCast(CtrlBox.Children(i), ImgLi)).BigPage, (TryCast(CtrlBox.Children(i), ImgLi)).BigPage)
-                ImgList.Add(sws)
+                ImgList.Add(New BitMapLi(TryCast(CtrlBox.Children(i), ImgLi).BigPage, TryCast(CtrlBox.Children(i), ImgLi).BigPage))
             Catch ex As Exception
 
             End Try
