@@ -36,6 +36,7 @@ Partial Module Common
     Public dashArray As Single() = New Single() {10, 8}
     Public TxtPoint As New System.Windows.Point(0, 0) '当前点击位置
     Public IniPath As String = System.AppDomain.CurrentDomain.BaseDirectory & "\Setting.ini" '配置文件路径
+    Public FontDir As String = AppDomain.CurrentDomain.BaseDirectory & "Fonts\" '字体文件夹
     Public PageLoadOk As Boolean = False
     Public ISOA4 As New PageMediaSize(PageMediaSizeName.ISOA4, 210 / 25.4 * 96, 297 / 25.4 * 96)
     Public A4Paper As New Paper With {.Name = "A4"}
@@ -74,7 +75,7 @@ Partial Module Common
                                     }
 
     Public yingK As New S_Ziti With {.Id = 0, .Name = "楷书",
-                                        .FFP = AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF",
+                                        .FFP = FontDir & "硬楷.TTF",
                                         .Fsize = 58, .FPoint = New PointF(0, 0), .CSize = New SizeF(50, 50)}
 #End Region
 

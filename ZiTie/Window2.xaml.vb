@@ -30,19 +30,19 @@ Partial Public Class Window2
         AddHandler Loaded, AddressOf VirtualizingPagerPanelWindowLoaded
 
         ' Only the first family found in each font file is kept.
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\硬行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "硬楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "硬行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "硬行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\软行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "软楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "软行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "软行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛行楷.TTF")(0))
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\毛行.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "毛楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "毛行楷.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "毛行.TTF")(0))
 
-        Flist.Add(Media.Fonts.GetFontFamilies(AppDomain.CurrentDomain.BaseDirectory & "Fonts\隶书.TTF")(0))
+        Flist.Add(Media.Fonts.GetFontFamilies(FontDir & "隶书.TTF")(0))
 
     End Sub
 
